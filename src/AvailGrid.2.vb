@@ -1,0 +1,603 @@
+#Region " Imports "
+
+Imports System.ComponentModel
+Imports System.Data.SqlClient
+
+#End Region
+
+Partial Public NotInheritable Class AvailGrid
+    Inherits System.Windows.Forms.UserControl
+
+#Region " CustomProperties "
+
+   <Category("Base")> _
+         Public Property [ReadOnly]() As Boolean
+      Get
+         Return Me._ReadOnly
+      End Get
+      Set(ByVal Value As Boolean)
+         Me._ReadOnly = Value
+
+         ' Read-only mode disables the edit commands and also swaps the grid's context menu for
+         ' the filter menu, so editing cannot be reached through it.
+         If Me._ReadOnly = True Then
+            Me.AddNew_Command.Enabled = False
+            Me.Modify_Command.Enabled = False
+            Me.Delete_Command.Enabled = False
+
+            Me._C1CommandHolder.SetC1ContextMenu(Me._DataGrid, Me._FilterMenu)
+         Else
+            Me.AddNew_Command.Enabled = True
+            Me.Modify_Command.Enabled = True
+            Me.Delete_Command.Enabled = True
+
+            Me._C1CommandHolder.SetC1ContextMenu(Me._DataGrid, Me._EditMenu)
+         End If
+      End Set
+   End Property
+
+
+   ''' <summary>
+   ''' Colours are kept as Object. Before a setter runs, a field is Nothing, and the getter's CType
+   ''' then yields Color.Empty.
+   ''' </summary>
+   Private _AlternatingBackColor, _BackColor, _ForeColor, _
+          _GridLineColor, _HeaderBackColor, _HeaderForeColor, _
+          _LinkColor, _SelectionBackColor, _SelectionForeColor As Object
+
+
+   <Category("Base")> _
+   Public Property ForeignTable() As String
+      Get
+         Return Me._ForeginTable
+      End Get
+      Set(ByVal Value As String)
+         Me._ForeginTable = Value
+         ' The select command must already hold a parameter with this name, or the indexer throws.
+         ' Set this before the adapter fills, or the previous value is used.
+         Me._SqlDataAdapter.SelectCommand.Parameters("@avail_ForeignTable").Value = Value
+      End Set
+   End Property
+
+
+   <Category("Base"), Browsable(False)> _
+   Public Property ForeignId() As Integer
+      Get
+         Return Me._ForeignId
+      End Get
+      Set(ByVal Value As Integer)
+         Me._ForeignId = Value
+         ' Same as ForeignTable: it only takes effect on the next fill.
+         Me._SqlDataAdapter.SelectCommand.Parameters("@avail_ForeignId").Value = Value
+      End Set
+   End Property
+
+
+   <Category("Base"), Browsable(False)> _
+      Public Property [ParentDataForm]() As DataForm
+      Get
+         Return Me._ParentDataForm
+      End Get
+      Set(ByVal Value As DataForm)
+         Me._ParentDataForm = Value
+      End Set
+   End Property
+
+
+   <Category("Base")> _
+   Public Property [AvailGridType]() As Enums.AvailGridType
+      Get
+         Return Me._AvailGridType
+      End Get
+      Set(ByVal Value As Enums.AvailGridType)
+         Me._AvailGridType = Value
+
+         ' Any other grid type leaves the label text as it was.
+         Select Case Value
+            Case Enums.AvailGridType.Company
+               Me.Contact.Text = "Száml.név:"
+            Case Enums.AvailGridType.Personal
+               Me.Contact.Text = "Cégnév:"
+         End Select
+
+      End Set
+   End Property
+
+
+   <Category("Base")> _
+   Public Property CountryTable() As String
+      Get
+         Return Me._CountryTable
+      End Get
+      Set(ByVal Value As String)
+         Me._CountryTable = Value
+      End Set
+   End Property
+
+
+   <Category("Base")> _
+   Public Property CityTable() As String
+      Get
+         Return Me._CityTable
+      End Get
+      Set(ByVal Value As String)
+         Me._CityTable = Value
+      End Set
+   End Property
+
+   ''' <summary>
+   ''' Default property. avail_AvailType 0 marks address rows. Unlike GetAddress, it returns
+   ''' Nothing, not an empty Address, when nothing matches.
+   ''' </summary>
+   Default Public ReadOnly Property [GetAllAddress](ByVal AddressType As Avail.AddressType) As Avail.Address()
+      Get
+         Dim Result() As DataRow
+         Dim AddrStr As String = "avail_AvailType = 0 AND "
+
+         Select Case AddressType
+            Case Avail.AddressType.Home
+               AddrStr &= "avail_Home = 1"
+            Case Avail.AddressType.Post
+               AddrStr &= "avail_Post = 1"
+            Case Avail.AddressType.Invoice
+               AddrStr &= "avail_Invoice = 1"
+            Case Avail.AddressType.Work
+               AddrStr &= "avail_Work = 1"
+         End Select
+
+         Result = Me.BaseDataSet.objAvail.Select(AddrStr)
+
+         If Result.Length = 0 Then Return Nothing
+
+         Dim Addr() As Avail.Address
+         Dim i As Int32
+         Dim Value As Avail.Address
+
+         ReDim Addr(Result.Length - 1)
+
+         For i = 0 To Result.Length - 1
+            Value = New Avail.Address(CType(Result(i).Item("avail_PostCode"), String), _
+                                      CType(Result(i).Item("avail_City"), String), _
+                                    CType(Result(i).Item("avail_Address"), String), _
+                                    CType(Result(i).Item("avail_Country"), Int32), Result(i).Item("avail_Contact"))
+            Addr(i) = Value
+         Next
+         Return Addr
+      End Get
+   End Property
+
+   Public ReadOnly Property [GetAddress](ByVal AddressType As Avail.AddressType) As Avail.Address
+      Get
+         Dim AddrStr As String = "avail_AvailType = 0 AND "
+         Select Case AddressType
+            Case Avail.AddressType.Home
+               AddrStr &= "avail_Home = 1"
+            Case Avail.AddressType.Post
+               AddrStr &= "avail_Post = 1"
+            Case Avail.AddressType.Invoice
+               AddrStr &= "avail_Invoice = 1"
+            Case Avail.AddressType.Work
+               AddrStr &= "avail_Work = 1"
+         End Select
+
+         ' When nothing matches, an empty Address with country 0 is returned, so callers always
+         ' get an object.
+         If Me.BaseDataSet.objAvail.Select(AddrStr).Length = 0 Then Return New Avail.Address("", "", "", 0, "")
+
+
+         ' Only the first matching row is used, even if several rows carry the same flag.
+         With Me.BaseDataSet.objAvail.Select(AddrStr)(0)
+            ' Nulls are replaced in the stored row itself, not in a copy, so the row's state
+            ' changes and a later update sees these columns as modified.
+            If IsDBNull(.Item("avail_PostCode")) Then .Item("avail_PostCode") = ""
+            If IsDBNull(.Item("avail_City")) Then .Item("avail_City") = ""
+            If IsDBNull(.Item("avail_Address")) Then .Item("avail_Address") = ""
+            If IsDBNull(.Item("avail_Contact")) Then .Item("avail_Contact") = ""
+
+            Dim Result As New Avail.Address(CType(.Item("avail_PostCode"), String), _
+               CType(.Item("avail_City"), String), _
+               CType(.Item("avail_Address"), String), _
+               CType(.Item("avail_Country"), Int32), .Item("avail_Contact"))
+            Return Result
+         End With
+      End Get
+   End Property
+
+   Public ReadOnly Property [GetAddress](ByVal Home As Boolean, ByVal Post As Boolean, ByVal Invoice As Boolean, ByVal Work As Boolean) As Avail.Address
+      Get
+         ' The "1=0" seed lets each flag be appended with OR. With every flag False the filter
+         ' matches nothing and the empty Address is returned. Home and Invoice give
+         ' "avail_AvailType = 0 AND (1=0 OR avail_Home = 1 OR avail_Invoice = 1)".
+         Dim AddrStr As String = "avail_AvailType = 0 AND (1=0"
+         If Home = True Then AddrStr &= " OR avail_Home = 1"
+         If Post = True Then AddrStr &= " OR avail_Post = 1"
+         If Invoice = True Then AddrStr &= " OR avail_Invoice = 1"
+         If Work = True Then AddrStr &= " OR avail_Work = 1"
+
+         AddrStr &= ")"
+
+         If Me.BaseDataSet.objAvail.Select(AddrStr).Length = 0 Then _
+            Return New Avail.Address("", "", "", 0, "")
+
+         With Me.BaseDataSet.objAvail.Select(AddrStr)(0)
+            Dim Result As New Avail.Address(CType(.Item("avail_PostCode"), String), _
+               CType(.Item("avail_City"), String), _
+               CType(.Item("avail_Address"), String), _
+               CType(.Item("avail_Country"), Int32), .Item("avail_Contact"))
+            Return Result
+         End With
+      End Get
+   End Property
+
+   Public ReadOnly Property [GetPhone](ByVal PhoneType As Avail.PhoneType) As Avail.Phone
+      Get
+         ' avail_AvailType 1 marks phone rows.
+         Dim PhoneStr As String = "avail_AvailType = 1 AND "
+         Select Case PhoneType
+            Case Avail.PhoneType.Fax
+               PhoneStr &= "avail_Fax = 1"
+            Case Avail.PhoneType.Home
+               PhoneStr &= "avail_Home = 1"
+            Case Avail.PhoneType.Mobile
+               PhoneStr &= "avail_Mobile = 1"
+            Case Avail.PhoneType.Work
+               PhoneStr &= "avail_Work = 1"
+         End Select
+
+         If Me.BaseDataSet.objAvail.Select(PhoneStr).Length = 0 Then Return New Avail.Phone("", "")
+
+         With Me.BaseDataSet.objAvail.Select(PhoneStr)(0)
+            Dim Result As New Avail.Phone(CType(.Item("avail_PreFix"), String), _
+               CType(.Item("avail_Number"), String))
+            Return Result
+         End With
+      End Get
+   End Property
+   Public ReadOnly Property [GetPhone](ByVal Home As Boolean, ByVal Work As Boolean, ByVal Mobile As Boolean, ByVal Fax As Boolean) As Avail.Phone
+      Get
+
+         ' Same "1=0" seed as the address overload. All flags False returns an empty Phone.
+         Dim PhoneStr As String = "avail_AvailType = 1 AND (1=0"
+         If Home = True Then PhoneStr &= " OR avail_Home = 1"
+         If Work = True Then PhoneStr &= " OR avail_Work = 1"
+         If Mobile = True Then PhoneStr &= " OR avail_Mobile = 1"
+         If Fax = True Then PhoneStr &= " OR avail_Fax = 1"
+
+         PhoneStr &= ")"
+
+         If Me.BaseDataSet.objAvail.Select(PhoneStr).Length = 0 Then Return New Avail.Phone("", "")
+
+         With Me.BaseDataSet.objAvail.Select(PhoneStr)(0)
+            Dim Result As New Avail.Phone(CType(.Item("avail_PreFix"), String), _
+               CType(.Item("avail_Number"), String))
+            Return Result
+         End With
+      End Get
+   End Property
+
+   Public ReadOnly Property [GetInternet](ByVal InternetType As Avail.InternetType) As Avail.Internet
+      Get
+         ' Passes False, so this overload only finds entries whose avail_EInvoiceMail is 0.
+         Return GetInternet(InternetType, False)
+      End Get
+   End Property
+
+   Public ReadOnly Property [GetInternet](ByVal InternetType As Avail.InternetType, ByVal EInvoiceMail As Boolean) As Avail.Internet
+      Get
+         ' avail_AvailType 2 marks internet rows.
+         Dim PhoneStr As String = "avail_AvailType = 2 AND "
+         Select Case InternetType
+            Case Avail.InternetType.Mail
+               PhoneStr &= "avail_Mail = 1"
+            Case Avail.InternetType.WebPage
+               PhoneStr &= "avail_WebPage = 1"
+         End Select
+
+         ' The e-invoice flag is always part of the filter. Mail with EInvoiceMail True gives
+         ' "avail_AvailType = 2 AND avail_Mail = 1 AND avail_EInvoiceMail=1".
+         PhoneStr &= " AND avail_EInvoiceMail=" & CType(IIf(EInvoiceMail = True, "1", "0"), String)
+
+         If Me.BaseDataSet.objAvail.Select(PhoneStr).Length = 0 Then Return New Avail.Internet("")
+
+         With Me.BaseDataSet.objAvail.Select(PhoneStr)(0)
+            Dim Result As New Avail.Internet(CType(.Item("avail_Internet"), String))
+
+            Return Result
+         End With
+      End Get
+   End Property
+
+   <Category("Colors")> Public Overloads Property [AlternatingBackColor]() As Color
+      Get
+         Return CType(Me._AlternatingBackColor, Color)
+      End Get
+      Set(ByVal Value As Color)
+         ' This and the other grid colour setters only store the value here. Only the two Controls
+         ' colour properties push colours onto controls.
+         Me._AlternatingBackColor = Value
+      End Set
+   End Property
+
+   <Category("Colors")> Public Overloads Property ControlsBackColor() As Color
+      Get
+         Return CType(Me._BackColor, Color)
+      End Get
+      Set(ByVal Value As Color)
+         Me._BackColor = Value
+
+         ' The same colour is applied to every input on all three panels, whichever panel is
+         ' visible.
+         Me.AvailType.BackColor = Value
+         Me.AvailAddress.BackColor = Value
+
+         Me.AvailPostCode.BackColor = Value
+         Me.AvailCity.BackColor = Value
+
+         Me.AvailCountry.BackColor = Value
+         Me.AvailPrefix.BackColor = Value
+
+         Me.AvailInternet.BackColor = Value
+         Me.AvailNumber.BackColor = Value
+
+         Me.AvailTypeList.BackColor = Value
+      End Set
+   End Property
+   <Category("Colors")> Public Overloads Property ControlsForeColor() As Color
+      Get
+         Return CType(Me._ForeColor, Color)
+      End Get
+      Set(ByVal Value As Color)
+         Me._ForeColor = Value
+
+         Me.AvailType.ForeColor = Value
+         Me.AvailAddress.ForeColor = Value
+
+         Me.AvailPostCode.ForeColor = Value
+         Me.AvailCity.ForeColor = Value
+
+         Me.AvailCountry.ForeColor = Value
+         Me.AvailPrefix.ForeColor = Value
+
+         Me.AvailInternet.ForeColor = Value
+         Me.AvailNumber.ForeColor = Value
+
+         Me.AvailTypeList.ForeColor = Value
+      End Set
+   End Property
+
+   <Category("Colors")> Public Overloads Property GridLineColor() As Color
+      Get
+         Return CType(Me._GridLineColor, Color)
+      End Get
+      Set(ByVal Value As Color)
+         Me._GridLineColor = Value
+      End Set
+   End Property
+
+
+   <Category("Colors")> Public Overloads Property HeaderBackColor() As Color
+      Get
+         Return CType(Me._HeaderBackColor, Color)
+      End Get
+      Set(ByVal Value As Color)
+         Me._HeaderBackColor = Value
+      End Set
+   End Property
+   <Category("Colors")> Public Overloads Property HeaderForeColor() As Color
+      Get
+         Return CType(Me._HeaderForeColor, Color)
+      End Get
+      Set(ByVal Value As Color)
+         Me._HeaderForeColor = Value
+      End Set
+   End Property
+
+
+   <Category("Colors")> Public Overloads Property LinkColor() As Color
+      Get
+         Return CType(Me._LinkColor, Color)
+      End Get
+      Set(ByVal Value As Color)
+         Me._LinkColor = Value
+      End Set
+   End Property
+
+
+   <Category("Colors")> Public Overloads Property SelectionBackColor() As Color
+      Get
+         Return CType(Me._SelectionBackColor, Color)
+      End Get
+      Set(ByVal Value As Color)
+         Me._SelectionBackColor = Value
+      End Set
+   End Property
+   <Category("Colors")> Public Overloads Property SelectionForeColor() As Color
+      Get
+         Return CType(Me._SelectionForeColor, Color)
+      End Get
+      Set(ByVal Value As Color)
+         Me._SelectionForeColor = Value
+      End Set
+   End Property
+
+
+   <Category("Colors")> Public Overloads Property CaptionBackColor() As Color
+      Get
+         ' Read and written straight on the grid, with no stored copy.
+         Return Me._DataGrid.CaptionBackColor
+      End Get
+      Set(ByVal Value As Color)
+         Me._DataGrid.CaptionBackColor = Value
+      End Set
+   End Property
+
+#End Region
+
+#Region " Events & Methods"
+
+   Public Property countryValueID() As Integer
+      Get
+         Return Me.CountryIDValue
+      End Get
+      Set(ByVal Value As Integer)
+         Me.CountryIDValue = Value
+      End Set
+   End Property
+
+   Private Sub Avail_Load( _
+   ByVal sender As System.Object, _
+   ByVal e As System.EventArgs) Handles MyBase.Load
+
+      ' The country list is queried only at run time, not in the designer. CountryTable is
+      ' concatenated into the SQL, so it must be set before the control loads.
+      If RunTime = True Then
+         ExecuteReader("SELECT country_UniId, country_NameHun FROM " & Me.CountryTable & " WHERE country_SysActive = 1 ORDER BY country_NameHun", Nothing, Me.BaseDataSet.istCountry, False, Nothing, -1)
+      End If
+
+      ' Calling the handler with Nothing arguments makes the grid start out showing all entries.
+      Me.All_Command_Click(Nothing, Nothing)
+   End Sub
+
+   Private Sub Avail_Resize( _
+   ByVal sender As System.Object, _
+   ByVal e As System.EventArgs) Handles Me.Resize
+      ' The buttons keep a fixed offset from the bottom-right corner: 32 pixels up, Save 177 and
+      ' Cancel 89 pixels from the right edge. At width 600, Save sits at x 423 and Cancel at x
+      ' 511.
+      Me.SaveBTN.Location = New Point(Me.Size.Width - 177, Me.Height - 32)
+      Me.CancelBTN.Location = New Point(Me.Size.Width - 89, Me.Height - 32)
+   End Sub
+
+   ''' <summary>
+   ''' The grid and the edit panel share the space, so exactly one of them is visible at a time.
+   ''' </summary>
+   Private Sub ShowDataGrid()
+      Me.oEditPNL.Visible = False
+      Me._DataGrid.Visible = True
+      Me._DataGrid.Focus()
+   End Sub
+
+   Private Sub ShowEditPanel()
+      Me._DataGrid.Visible = False
+      Me.oEditPNL.Visible = True
+   End Sub
+
+   Private Sub AvailType_SelectedIndexChanged( _
+   ByVal sender As Object, _
+   ByVal e As System.EventArgs) Handles AvailType.SelectedIndexChanged
+
+      ' BeginUpdate and EndUpdate batch the clear and re-add into one redraw.
+      Me.AvailTypeList.BeginUpdate()
+
+      Select Case AvailType.SelectedIndex
+
+         ' The cases compare the combo's SelectedIndex with Avail.AvailType values, so the combo's
+         ' items must stay in the same order as that enum.
+         Case Avail.AvailType.Addres
+            Me.AddressPNL.Visible = True
+            Me.PhonePNL.Visible = False
+            Me.InternetPNL.Visible = False
+
+            ' Clearing the list drops any ticks, so the list has to be filled again for the
+            ' current row before its flags are shown. The order of the items added below is the
+            ' order SaveListView reads by index.
+            Me.AvailTypeList.Items.Clear()
+            Select Case Me._AvailGridType
+               Case Enums.AvailGridType.Company
+                  ' Company addresses get only three boxes, so avail_Work is never offered or
+                  ' saved for them.
+                  Me.AvailTypeList.Items.Add("Telephely")
+                  Me.AvailTypeList.Items.Add("Posta")
+                  Me.AvailTypeList.Items.Add("Számlázási")
+
+               Case Enums.AvailGridType.Personal
+                  Me.AvailTypeList.Items.Add("Lakcím")
+                  Me.AvailTypeList.Items.Add("Postai")
+                  Me.AvailTypeList.Items.Add("Számlázási")
+                  Me.AvailTypeList.Items.Add("Munkahelyi")
+            End Select
+
+         Case Avail.AvailType.Phone
+            Me.AddressPNL.Visible = False
+            Me.PhonePNL.Visible = True
+            Me.InternetPNL.Visible = False
+
+            Me.AvailTypeList.Items.Clear()
+            Select Case Me._AvailGridType
+               Case Enums.AvailGridType.Company
+                  ' For a company the first phone box is stored in avail_Home, not avail_Work (see
+                  ' SaveListView).
+                  Me.AvailTypeList.Items.Add("Vonalas")
+                  Me.AvailTypeList.Items.Add("Fax")
+                  Me.AvailTypeList.Items.Add("Mobil")
+
+               Case Enums.AvailGridType.Personal
+                  Me.AvailTypeList.Items.Add("Mobil")
+                  Me.AvailTypeList.Items.Add("Otthoni")
+                  Me.AvailTypeList.Items.Add("Munkahelyi")
+                  Me.AvailTypeList.Items.Add("Fax")
+            End Select
+
+         Case Avail.AvailType.Internet
+            Me.AddressPNL.Visible = False
+            Me.PhonePNL.Visible = False
+            Me.InternetPNL.Visible = True
+
+            Me.AvailTypeList.Items.Clear()
+            Me.AvailTypeList.Items.Add("E-Mail")
+            Me.AvailTypeList.Items.Add("Web")
+      End Select
+
+      Me.AvailTypeList.EndUpdate()
+   End Sub
+
+   ''' <summary>
+   ''' Writes the ticks back into the row the currency manager points at. It reads by position, so
+   ''' the list must have been built by AvailType_SelectedIndexChanged for the same type and grid
+   ''' type. With fewer items, GetItemChecked throws.
+   ''' </summary>
+   Private Sub SaveListView()
+      Select Case AvailType.SelectedIndex
+
+         Case Avail.AvailType.Addres
+            Select Case Me._AvailGridType
+               ' Company rows never get avail_Work written here; whatever value the row already
+               ' holds stays.
+               Case Enums.AvailGridType.Company
+                  Me._CurrencyManager.Current.[Item]("avail_Home") = AvailTypeList.GetItemChecked(0)
+                  Me._CurrencyManager.Current.[Item]("avail_Post") = AvailTypeList.GetItemChecked(1)
+                  Me._CurrencyManager.Current.[Item]("avail_Invoice") = AvailTypeList.GetItemChecked(2)
+               Case Enums.AvailGridType.Personal
+                  Me._CurrencyManager.Current.[Item]("avail_Home") = AvailTypeList.GetItemChecked(0)
+                  Me._CurrencyManager.Current.[Item]("avail_Post") = AvailTypeList.GetItemChecked(1)
+                  Me._CurrencyManager.Current.[Item]("avail_Invoice") = AvailTypeList.GetItemChecked(2)
+                  Me._CurrencyManager.Current.[Item]("avail_Work") = AvailTypeList.GetItemChecked(3)
+            End Select
+
+         Case Avail.AvailType.Phone
+            Select Case Me._AvailGridType
+               ' Same positions as the company phone list: box 0 goes to avail_Home, 1 to
+               ' avail_Fax, 2 to avail_Mobile.
+               Case Enums.AvailGridType.Company
+                  Me._CurrencyManager.Current.[Item]("avail_Home") = AvailTypeList.GetItemChecked(0)
+                  Me._CurrencyManager.Current.[Item]("avail_Fax") = AvailTypeList.GetItemChecked(1)
+                  Me._CurrencyManager.Current.[Item]("avail_Mobile") = AvailTypeList.GetItemChecked(2)
+               Case Enums.AvailGridType.Personal
+                  ' The personal phone list starts with the mobile box, so the index-to-column
+                  ' mapping differs from the company branch.
+                  Me._CurrencyManager.Current.[Item]("avail_Mobile") = AvailTypeList.GetItemChecked(0)
+                  Me._CurrencyManager.Current.[Item]("avail_Home") = AvailTypeList.GetItemChecked(1)
+                  Me._CurrencyManager.Current.[Item]("avail_Work") = AvailTypeList.GetItemChecked(2)
+                  Me._CurrencyManager.Current.[Item]("avail_Fax") = AvailTypeList.GetItemChecked(3)
+            End Select
+
+         Case Avail.AvailType.Internet
+            Me._CurrencyManager.Current.[Item]("avail_Mail") = AvailTypeList.GetItemChecked(0)
+            Me._CurrencyManager.Current.[Item]("avail_WebPage") = AvailTypeList.GetItemChecked(1)
+
+      End Select
+
+   End Sub
+#End Region
+
+End Class
