@@ -37,15 +37,6 @@ Partial Public NotInheritable Class AvailGrid
    End Property
 
 
-   ''' <summary>
-   ''' Colours are kept as Object. Before a setter runs, a field is Nothing, and the getter's CType
-   ''' then yields Color.Empty.
-   ''' </summary>
-   Private _AlternatingBackColor, _BackColor, _ForeColor, _
-          _GridLineColor, _HeaderBackColor, _HeaderForeColor, _
-          _LinkColor, _SelectionBackColor, _SelectionForeColor As Object
-
-
    <Category("Base")> _
    Public Property ForeignTable() As String
       Get
@@ -452,7 +443,17 @@ Partial Public NotInheritable Class AvailGrid
       ' concatenated into the SQL, so it must be set before the control loads.
       If RunTime = True Then
          ExecuteReader("SELECT country_UniId, country_NameHun FROM " & Me.CountryTable & " WHERE country_SysActive = 1 ORDER BY country_NameHun", Nothing, Me.BaseDataSet.istCountry, False, Nothing, -1)
+         ExecuteReader("SELECT city_UniId, city_PostCode, city_Name FROM " & Me.CityTable & " ORDER BY city_Name", Nothing, Me.BaseDataSet.istCity, False, Nothing, -1)
+         Me._SqlDataAdapter.Fill(Me.BaseDataSet.objAvail)
       End If
+
+      Me._DataGrid.AlternatingBackColor = Me.AlternatingBackColor
+      Me._DataGrid.GridLineColor = Me.GridLineColor
+      Me._DataGrid.HeaderBackColor = Me.HeaderBackColor
+      Me._DataGrid.HeaderForeColor = Me.HeaderForeColor
+      Me._DataGrid.LinkColor = Me.LinkColor
+      Me._DataGrid.SelectionBackColor = Me.SelectionBackColor
+      Me._DataGrid.SelectionForeColor = Me.SelectionForeColor
 
       ' Calling the handler with Nothing arguments makes the grid start out showing all entries.
       Me.All_Command_Click(Nothing, Nothing)
@@ -597,6 +598,127 @@ Partial Public NotInheritable Class AvailGrid
 
       End Select
 
+   End Sub
+
+   ''' <summary>
+   ''' The counterpart of SaveListView: builds the tick list for the current row's type and ticks
+   ''' it from the row's flags, by the same positions.
+   ''' </summary>
+   Private Sub LoadListView()
+      Dim Columns() As String = {}
+      Me.AvailType_SelectedIndexChanged(Nothing, Nothing)
+      Select Case AvailType.SelectedIndex
+         Case Avail.AvailType.Addres
+            Columns = New String() {"avail_Home", "avail_Post", "avail_Invoice", "avail_Work"}
+         Case Avail.AvailType.Phone
+            If Me._AvailGridType = Enums.AvailGridType.Company Then
+               Columns = New String() {"avail_Home", "avail_Fax", "avail_Mobile"}
+            Else
+               Columns = New String() {"avail_Mobile", "avail_Home", "avail_Work", "avail_Fax"}
+            End If
+         Case Avail.AvailType.Internet
+            Columns = New String() {"avail_Mail", "avail_WebPage"}
+      End Select
+      For i As Integer = 0 To Me.AvailTypeList.Items.Count - 1
+         Me.AvailTypeList.SetItemChecked(i, True.Equals(Me._CurrencyManager.Current.[Item](Columns(i))))
+      Next
+   End Sub
+
+   Private Sub All_Command_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles All_Command.Click
+      Me.AvailDV.RowFilter = ""
+   End Sub
+
+   Private Sub Address_Command_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Address_Command.Click
+      Me.AvailDV.RowFilter = "avail_AvailType = 0"
+   End Sub
+
+   Private Sub Phone_Command_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Phone_Command.Click
+      Me.AvailDV.RowFilter = "avail_AvailType = 1"
+   End Sub
+
+   Private Sub Internet_Command_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Internet_Command.Click
+      Me.AvailDV.RowFilter = "avail_AvailType = 2"
+   End Sub
+
+   Private Sub AddNew_Command_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddNew_Command.Click
+      Me._CurrencyManager.AddNew()
+      Me._CurrencyManager.Current.[Item]("avail_ForeignTable") = Me.ForeignTable
+      Me._CurrencyManager.Current.[Item]("avail_ForeignId") = Me.ForeignId
+      Me._CurrencyManager.Current.[Item]("avail_Country") = Me.countryValueID
+      Me.LoadListView()
+      Me.ShowEditPanel()
+      Me.AvailState = "New"
+   End Sub
+
+   Private Sub Modify_Command_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Modify_Command.Click
+      Me._CurrencyManager.Current.BeginEdit()
+      Me.LoadListView()
+      Me.ShowEditPanel()
+      Me.AvailState = "Modify"
+   End Sub
+
+   Private Sub Delete_Command_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Delete_Command.Click
+      Me._CurrencyManager.RemoveAt(Me._CurrencyManager.Position)
+      Me._SqlDataAdapter.Update(Me.BaseDataSet.objAvail)
+   End Sub
+
+   ''' <summary>
+   ''' Marks Box on the error provider when its text fails Pattern.
+   ''' </summary>
+   Private Function CheckInput(ByVal Box As TextBox, ByVal Pattern As String, ByVal Message As String) As Boolean
+      If System.Text.RegularExpressions.Regex.IsMatch(Box.Text, Pattern) Then Return True
+      Me._ErrorProvider.SetError(Box, Message)
+      Return False
+   End Function
+
+   Private Sub SaveBTN_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveBTN.Click
+      Dim Valid As Boolean = True
+      Me._ErrorProvider.Clear()
+      Select Case AvailType.SelectedIndex
+         Case Avail.AvailType.Phone
+            Valid = CheckInput(Me.AvailPrefix, PHONE_PREFIX_REGEX, "Hibás előhívó!") And _
+                    CheckInput(Me.AvailNumber, PHONE_NUMBER_REGEX, "Hibás telefonszám!")
+         Case Avail.AvailType.Internet
+            If AvailTypeList.GetItemChecked(0) Then Valid = CheckInput(Me.AvailInternet, INTERNET_EMAIL_REGEX, "Hibás e-mail cím!")
+            If AvailTypeList.GetItemChecked(1) Then Valid = Valid And CheckInput(Me.AvailInternet, INTERNET_WEB_REGEX, "Hibás webcím!")
+      End Select
+      If Valid = False Then Return
+
+      Me.SaveListView()
+      Me._CurrencyManager.EndCurrentEdit()
+      Me._SqlDataAdapter.Update(Me.BaseDataSet.objAvail)
+      Me.ShowDataGrid()
+      Me.AvailState = "Browse"
+   End Sub
+
+   Private Sub CancelBTN_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelBTN.Click
+      Me._CurrencyManager.CancelCurrentEdit()
+      Me._ErrorProvider.Clear()
+      Me.ShowDataGrid()
+      Me.AvailState = "Browse"
+   End Sub
+
+   ''' <summary>
+   ''' A key or an opened list in a box marks its next change as the user's pick, not the binding's.
+   ''' </summary>
+   Private Sub AvailPostCode_KeyPress(ByVal sender As Object, ByVal e As System.EventArgs) Handles AvailPostCode.KeyPress, AvailPostCode.DropDown
+      Me._PostCodeKeyPress = True
+   End Sub
+
+   Private Sub AvailCity_KeyPress(ByVal sender As Object, ByVal e As System.EventArgs) Handles AvailCity.KeyPress, AvailCity.DropDown
+      Me._CityKeyPress = True
+   End Sub
+
+   Private Sub AvailPostCode_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AvailPostCode.SelectedIndexChanged
+      If Me._PostCodeKeyPress = False Or Me.AvailPostCode.SelectedIndex < 0 Then Return
+      Me._PostCodeKeyPress = False
+      Me.AvailCity.Text = Me.PostCodeView(Me.AvailPostCode.SelectedIndex)("city_Name")
+   End Sub
+
+   Private Sub AvailCity_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AvailCity.SelectedIndexChanged
+      If Me._CityKeyPress = False Or Me.AvailCity.SelectedIndex < 0 Then Return
+      Me._CityKeyPress = False
+      Me.AvailPostCode.Text = Me.CityView(Me.AvailCity.SelectedIndex)("city_PostCode")
    End Sub
 #End Region
 

@@ -69,9 +69,12 @@ Partial Public NotInheritable Class AvailGrid
 
         'Add any initialization after the InitializeComponent() call
         _SqlConnection = connection
-        ' The adapter's select command got the designer's connection inside InitializeComponent,
-        ' so replacing the field alone would not redirect it.
+        ' The adapter's commands got the designer's connection inside InitializeComponent, so
+        ' replacing the field alone would not redirect them.
         _SqlDataAdapter.SelectCommand.Connection = connection
+        _SqlDataAdapter.InsertCommand.Connection = connection
+        _SqlDataAdapter.UpdateCommand.Connection = connection
+        _SqlDataAdapter.DeleteCommand.Connection = connection
         _CurrencyManager = Me.BindingContext(AvailDV)
     End Sub
 
