@@ -77,6 +77,29 @@ Public Class AvailGridTests
         Item.PerformClick()
     End Sub
 
+    ''' <summary>
+    ''' Types Text into the box Name, or picks the item of that index in a list, and leaves the box
+    ''' as a user does, which hands the value to the binding.
+    ''' </summary>
+    Private Sub Enter(ByVal Grid As AvailGrid, ByVal Name As String, ByVal Value As Object)
+        Dim Box As Control = Find(Of Control)(Grid, Name)
+        If TypeOf Box Is TextBox Then Box.Text = Value Else CType(Box, ListControl).SelectedIndex = Value
+        Form.ValidateChildren()
+    End Sub
+
+    Private Shared Sub Tick(ByVal Grid As AvailGrid, ByVal Index As Integer, ByVal Checked As Boolean)
+        Find(Of CheckedListBox)(Grid, "AvailTypeList").SetItemChecked(Index, Checked)
+    End Sub
+
+    Private Shared Sub Press(ByVal Grid As AvailGrid, ByVal Button As String)
+        Find(Of Button)(Grid, Button).PerformClick()
+    End Sub
+
+    Private Shared Function Mark(ByVal Grid As AvailGrid, ByVal Box As String) As String
+        Dim Provider As ErrorProvider = GetType(AvailGrid).GetProperty("_ErrorProvider", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Grid)
+        Return Provider.GetError(Find(Of Control)(Grid, Box))
+    End Function
+
     Private Shared Function Texts(ByVal Items As ToolStripItemCollection) As String()
         Return Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray()
     End Function
@@ -157,5 +180,116 @@ Public Class AvailGridTests
         Show(Grid)
         Assert.Equal(Drawing.Color.Red, Find(Of DataGrid)(Grid, "_DataGrid").HeaderBackColor)
         Assert.Equal(Drawing.Color.Green, Find(Of DataGrid)(Grid, "_DataGrid").CaptionBackColor)
+    End Sub
+
+    <Fact> Public Sub AddedEntriesReachTheDatabaseAndANewControlReadsThem()
+        Dim Grid As AvailGrid = Show()
+        Grid.ReadOnly = False
+        Click(Grid, "Új")
+        Enter(Grid, "AvailAddress", "Fő utca 1.")
+        Enter(Grid, "AvailCountry", 1)
+        Tick(Grid, 0, True)
+        Press(Grid, "SaveBTN")
+        Click(Grid, "Új")
+        Enter(Grid, "AvailType", 1)
+        Enter(Grid, "AvailPrefix", "+36 1")
+        Enter(Grid, "AvailNumber", "234-5678")
+        Tick(Grid, 0, True)
+        Press(Grid, "SaveBTN")
+        Assert.Equal(2, Count("avail_ForeignTable = 'test'"))
+        Assert.Equal(2, Shown(Grid))
+        Dim Again As AvailGrid = Show()
+        Assert.Equal("Fő utca 1. 1", Again.GetAddress(Avail.AddressType.Home).Street & " " & Again.GetAddress(Avail.AddressType.Home).Country)
+        Assert.Equal("234-5678", Again.GetPhone(Avail.PhoneType.Mobile).Number)
+    End Sub
+
+    <Fact> Public Sub ModifyKeepsTheTicksAndSavesTheChange()
+        Insert(Owner, 1, "avail_PreFix, avail_Number, avail_Home, avail_Fax", "+36 1", "111-1111", True, True)
+        Dim Grid As AvailGrid = Show()
+        Grid.ReadOnly = False
+        Click(Grid, "Módosítás")
+        Assert.Equal({1, 3}, Find(Of CheckedListBox)(Grid, "AvailTypeList").CheckedIndices.Cast(Of Integer))
+        Enter(Grid, "AvailNumber", "222-2222")
+        Press(Grid, "SaveBTN")
+        Assert.Equal(1, Count("avail_Number = '222-2222' AND avail_Home = 1 AND avail_Fax = 1 AND avail_Mobile = 0"))
+    End Sub
+
+    <Fact> Public Sub DeleteRemovesTheRowFromTheDatabase()
+        Insert(Owner, 1, "avail_Number", "111-1111")
+        Dim Grid As AvailGrid = Show()
+        Grid.ReadOnly = False
+        Click(Grid, "Törlés")
+        Assert.Equal(0, Count("1 = 1"))
+        Assert.Equal(0, Shown(Grid))
+    End Sub
+
+    <Fact> Public Sub CancelLeavesTheDatabaseAndTheGridAsTheyWere()
+        Insert(Owner, 1, "avail_Number", "111-1111")
+        Dim Grid As AvailGrid = Show()
+        Grid.ReadOnly = False
+        Click(Grid, "Új")
+        Enter(Grid, "AvailNumber", "222-2222")
+        Press(Grid, "CancelBTN")
+        Click(Grid, "Módosítás")
+        Enter(Grid, "AvailNumber", "333-3333")
+        Press(Grid, "CancelBTN")
+        Assert.Equal(1, Shown(Grid))
+        Assert.Equal("111-1111", CType(Find(Of DataGrid)(Grid, "_DataGrid").DataSource, DataView)(0)("avail_Number"))
+        Assert.Equal(1, Count("avail_Number = '111-1111'"))
+        Assert.Equal(1, Count("1 = 1"))
+        Assert.True(Find(Of DataGrid)(Grid, "_DataGrid").Visible)
+    End Sub
+
+    <Fact> Public Sub SaveRefusesWhatFailsItsPatternAndWritesNothing()
+        Dim Grid As AvailGrid = Show()
+        Grid.ReadOnly = False
+        Click(Grid, "Új")
+        Enter(Grid, "AvailType", 1)
+        Enter(Grid, "AvailPrefix", "36 1")
+        Enter(Grid, "AvailNumber", "-123")
+        Press(Grid, "SaveBTN")
+        Assert.NotEqual("", Mark(Grid, "AvailPrefix"))
+        Assert.NotEqual("", Mark(Grid, "AvailNumber"))
+        Enter(Grid, "AvailType", 2)
+        Enter(Grid, "AvailInternet", "info.ceg.hu")
+        Tick(Grid, 0, True)
+        Press(Grid, "SaveBTN")
+        Assert.NotEqual("", Mark(Grid, "AvailInternet"))
+        Enter(Grid, "AvailInternet", "www.ceg.hu")
+        Tick(Grid, 0, False)
+        Tick(Grid, 1, True)
+        Press(Grid, "SaveBTN")
+        Assert.NotEqual("", Mark(Grid, "AvailInternet"))
+        Assert.Equal(0, Count("1 = 1"))
+        Enter(Grid, "AvailInternet", "http://www.ceg.hu")
+        Press(Grid, "SaveBTN")
+        Assert.Equal("", Mark(Grid, "AvailInternet"))
+        Assert.Equal(1, Count("avail_Internet = 'http://www.ceg.hu' AND avail_WebPage = 1"))
+    End Sub
+
+    <Fact> Public Sub PickingAPostcodeFillsItsCityAndACityItsPostcode()
+        Dim Grid As AvailGrid = Show()
+        Grid.ReadOnly = False
+        Click(Grid, "Új")
+        Dim PostCode As ComboBox = Find(Of ComboBox)(Grid, "AvailPostCode"), City As ComboBox = Find(Of ComboBox)(Grid, "AvailCity")
+        PostCode.DroppedDown = True
+        PostCode.SelectedIndex = PostCode.FindStringExact("6720")
+        Assert.Equal("Szeged", City.Text)
+        City.DroppedDown = True
+        City.SelectedIndex = City.FindStringExact("Győr")
+        Assert.Equal("9021", PostCode.Text)
+    End Sub
+
+    <Fact> Public Sub AControlOnTheCallersConnectionSaves()
+        Using Connection As New SqlConnection(Globals.ConnectionString)
+            Dim Grid As AvailGrid = Show(New AvailGrid(Connection))
+            Grid.ReadOnly = False
+            Click(Grid, "Új")
+            Enter(Grid, "AvailType", 2)
+            Enter(Grid, "AvailInternet", "info@ceg.hu")
+            Tick(Grid, 0, True)
+            Press(Grid, "SaveBTN")
+        End Using
+        Assert.Equal(1, Count("avail_Internet = 'info@ceg.hu' AND avail_Mail = 1"))
     End Sub
 End Class
