@@ -478,9 +478,14 @@ Partial Public NotInheritable Class AvailGrid
       Me._DataGrid.Focus()
    End Sub
 
+   ''' <summary>
+   ''' Takes the focus from the grid too, whose cell editor would otherwise end the pending edit when
+   ''' it loses the focus later.
+   ''' </summary>
    Private Sub ShowEditPanel()
       Me._DataGrid.Visible = False
       Me.oEditPNL.Visible = True
+      Me.AvailType.Focus()
    End Sub
 
    Private Sub AvailType_SelectedIndexChanged( _
@@ -641,19 +646,19 @@ Partial Public NotInheritable Class AvailGrid
    End Sub
 
    Private Sub AddNew_Command_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AddNew_Command.Click
+      Me.ShowEditPanel()
       Me._CurrencyManager.AddNew()
       Me._CurrencyManager.Current.[Item]("avail_ForeignTable") = Me.ForeignTable
       Me._CurrencyManager.Current.[Item]("avail_ForeignId") = Me.ForeignId
       Me._CurrencyManager.Current.[Item]("avail_Country") = Me.countryValueID
       Me.LoadListView()
-      Me.ShowEditPanel()
       Me.AvailState = "New"
    End Sub
 
    Private Sub Modify_Command_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Modify_Command.Click
+      Me.ShowEditPanel()
       Me._CurrencyManager.Current.BeginEdit()
       Me.LoadListView()
-      Me.ShowEditPanel()
       Me.AvailState = "Modify"
    End Sub
 

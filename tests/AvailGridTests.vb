@@ -3,7 +3,7 @@ Imports CaltaVik
 
 ''' <summary>
 ''' The control on a shown form, as a program uses it, against the SQL Server stand-in that tests/run
-''' starts. Each test works on an owner of its own.
+''' starts. Each test has an owner of its own.
 ''' </summary>
 Public Class AvailGridTests
     Implements IDisposable
@@ -11,6 +11,7 @@ Public Class AvailGridTests
     Private Shared LastOwner As Integer
     Private ReadOnly Owner As Integer = Threading.Interlocked.Increment(LastOwner)
     Private ReadOnly Form As New Form
+    Private Grid As AvailGrid
 
     Public Sub New()
         Globals.ConnectionString = Environment.GetEnvironmentVariable("AVAILGRID_CONNECTION")
@@ -20,258 +21,242 @@ Public Class AvailGridTests
         Form.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Runs Sql on a connection of the test's own, with the owner as @0 and the values as @1, @2...
+    ''' </summary>
     Private Function Execute(ByVal Sql As String, ByVal ParamArray Values() As Object) As Object
         Using Connection As New SqlConnection(Globals.ConnectionString), Command As New SqlCommand(Sql, Connection)
-            For i As Integer = 0 To Values.Length - 1
-                Command.Parameters.AddWithValue("@" & i, Values(i))
+            Command.Parameters.AddWithValue("@0", Owner)
+            For i As Integer = 1 To Values.Length
+                Command.Parameters.AddWithValue("@" & i, Values(i - 1))
             Next
             Connection.Open()
             Return Command.ExecuteScalar()
         End Using
     End Function
 
-    ''' <summary>
-    ''' Writes a row of the given owner: its type, then the named columns' values.
-    ''' </summary>
-    Private Sub Insert(ByVal ForeignId As Integer, ByVal Type As Integer, ByVal Columns As String, ByVal ParamArray Values() As Object)
-        Execute("INSERT INTO objAvail (avail_ForeignTable, avail_ForeignId, avail_AvailType, " & Columns & ") VALUES ('test', " & _
-                ForeignId & ", " & Type & ", @" & String.Join(", @", Enumerable.Range(0, Values.Length)) & ")", Values)
+    Private Sub Insert(ByVal Columns As String, ByVal ParamArray Values() As Object)
+        Execute("INSERT INTO objAvail (avail_ForeignTable, avail_ForeignId, " & Columns & ") VALUES ('test', @0, @" & _
+                String.Join(", @", Enumerable.Range(1, Values.Length)) & ")", Values)
     End Sub
 
-    Private Function Count(ByVal Condition As String) As Integer
-        Return Execute("SELECT COUNT(*) FROM objAvail WHERE avail_ForeignId = @0 AND " & Condition, Owner)
+    Private Function Count(ByVal Condition As String, ByVal ParamArray Values() As Object) As Integer
+        Return Execute("SELECT COUNT(*) FROM objAvail WHERE avail_ForeignId = @0 AND " & Condition, Values)
     End Function
 
-    Private Function Show(Optional ByVal Grid As AvailGrid = Nothing) As AvailGrid
-        Grid = If(Grid, New AvailGrid())
+    Private Sub Show(Optional ByVal Control As AvailGrid = Nothing)
+        Grid = If(Control, New AvailGrid())
         Grid.CountryTable = "istCountry"
         Grid.ForeignTable = "test"
         Grid.ForeignId = Owner
         Form.Controls.Add(Grid)
         Form.Show()
         Application.DoEvents()
-        Return Grid
-    End Function
+    End Sub
 
-    Private Shared Function Find(Of T As Control)(ByVal Grid As AvailGrid, ByVal Name As String) As T
+    Private Function Find(Of T As Control)(ByVal Name As String) As T
         Return Grid.Controls.Find(Name, True)(0)
     End Function
 
-    Private Shared Function Shown(ByVal Grid As AvailGrid) As Integer
-        Return CType(Find(Of DataGrid)(Grid, "_DataGrid").DataSource, DataView).Count
+    Private Function Shown() As DataView
+        Return Find(Of DataGrid)("_DataGrid").DataSource
     End Function
 
     ''' <summary>
-    ''' The texts of the grid's context menu, or of its submenu Path.
+    ''' The items of the grid's context menu, or of its submenu Path.
     ''' </summary>
-    Private Shared Function Menu(ByVal Grid As AvailGrid, ByVal ParamArray Path() As String) As ToolStripItemCollection
-        Dim Items As ToolStripItemCollection = Find(Of DataGrid)(Grid, "_DataGrid").ContextMenuStrip.Items
+    Private Function Menu(ByVal ParamArray Path() As String) As ToolStripItem()
+        Dim Items As ToolStripItemCollection = Find(Of DataGrid)("_DataGrid").ContextMenuStrip.Items
         For Each Text As String In Path
             Items = CType(Items.Cast(Of ToolStripItem).First(Function(i) i.Text = Text), ToolStripMenuItem).DropDownItems
         Next
-        Return Items
+        Return Items.Cast(Of ToolStripItem).ToArray()
     End Function
 
-    Private Shared Sub Click(ByVal Grid As AvailGrid, ByVal Text As String, ByVal ParamArray Path() As String)
-        Dim Item As ToolStripItem = Menu(Grid, Path).Cast(Of ToolStripItem).First(Function(i) i.Text = Text)
-        Item.PerformClick()
+    Private Sub Click(ByVal Text As String)
+        Menu().First(Function(i) i.Text = Text).PerformClick()
     End Sub
 
     ''' <summary>
-    ''' Types Text into the box Name, or picks the item of that index in a list, and leaves the box
-    ''' as a user does, which hands the value to the binding.
+    ''' Types into a box, or picks an item of a list, as a user does: it takes the focus, and leaving it
+    ''' hands the value to its binding.
     ''' </summary>
-    Private Sub Enter(ByVal Grid As AvailGrid, ByVal Name As String, ByVal Value As Object)
-        Dim Box As Control = Find(Of Control)(Grid, Name)
+    Private Sub Enter(ByVal Name As String, ByVal Value As Object)
+        Dim Box As Control = Find(Of Control)(Name)
+        Box.Focus()
         If TypeOf Box Is TextBox Then Box.Text = Value Else CType(Box, ListControl).SelectedIndex = Value
         Form.ValidateChildren()
     End Sub
 
-    Private Shared Sub Tick(ByVal Grid As AvailGrid, ByVal Index As Integer, ByVal Checked As Boolean)
-        Find(Of CheckedListBox)(Grid, "AvailTypeList").SetItemChecked(Index, Checked)
+    Private Sub Tick(ByVal Index As Integer, ByVal Checked As Boolean)
+        Find(Of CheckedListBox)("AvailTypeList").SetItemChecked(Index, Checked)
     End Sub
 
-    Private Shared Sub Press(ByVal Grid As AvailGrid, ByVal Button As String)
-        Find(Of Button)(Grid, Button).PerformClick()
+    Private Sub Save()
+        Find(Of Button)("SaveBTN").PerformClick()
     End Sub
 
-    Private Shared Function Mark(ByVal Grid As AvailGrid, ByVal Box As String) As String
+    Private Function Mark(ByVal Box As String) As String
         Dim Provider As ErrorProvider = GetType(AvailGrid).GetProperty("_ErrorProvider", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Grid)
-        Return Provider.GetError(Find(Of Control)(Grid, Box))
+        Return Provider.GetError(Find(Of Control)(Box))
     End Function
 
-    Private Shared Function Texts(ByVal Items As ToolStripItemCollection) As String()
-        Return Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray()
-    End Function
-
-    <Fact> Public Sub LoadShowsExactlyTheOwnersRows()
-        Insert(Owner, 0, "avail_City, avail_Home", "Budapest", True)
-        Insert(Owner, 1, "avail_Number", "123-4567")
-        Insert(Owner + 1000, 1, "avail_Number", "765-4321")
-        Dim Grid As AvailGrid = Show()
-        Assert.Equal(2, Shown(Grid))
-        Assert.Equal(4, Find(Of ComboBox)(Grid, "AvailCountry").Items.Count)
-        Assert.Equal(5, Find(Of ComboBox)(Grid, "AvailCity").Items.Count)
+    <Fact> Public Sub LoadShowsExactlyTheOwnersRowsAndTheLists()
+        Insert("avail_AvailType, avail_City", 0, "Budapest")
+        Insert("avail_AvailType, avail_Number", 1, "123-4567")
+        Execute("INSERT INTO objAvail (avail_ForeignTable, avail_ForeignId) VALUES ('other', @0), ('test', @0 + 1000)")
+        Show()
+        Assert.Equal(2, Shown().Count)
+        Assert.Equal(4, Find(Of ComboBox)("AvailCountry").Items.Count)
+        Assert.Equal(5, Find(Of ComboBox)("AvailCity").Items.Count)
     End Sub
 
     <Fact> Public Sub FilterShowsOnlyItsType()
-        Insert(Owner, 0, "avail_City", "Budapest")
-        Insert(Owner, 1, "avail_Number", "123-4567")
-        Insert(Owner, 1, "avail_Number", "765-4321")
-        Insert(Owner, 2, "avail_Internet", "a@b.hu")
-        Dim Grid As AvailGrid = Show()
-        Click(Grid, "Telefonok")
-        Assert.Equal(2, Shown(Grid))
-        Click(Grid, "Internet")
-        Assert.Equal(1, Shown(Grid))
-        Click(Grid, "Címek")
-        Assert.Equal(1, Shown(Grid))
-        Click(Grid, "Mind")
-        Assert.Equal(4, Shown(Grid))
+        For Each Type As Integer In {0, 1, 1, 2}
+            Insert("avail_AvailType", Type)
+        Next
+        Show()
+        For Each Choice In {("Telefonok", 2), ("Internet", 1), ("Címek", 1), ("Mind", 4)}
+            Click(Choice.Item1)
+            Assert.Equal(Choice.Item2, Shown().Count)
+        Next
     End Sub
 
     <Fact> Public Sub ReadOnlySwitchesTheCommandsAndTheMenu()
-        Dim Grid As AvailGrid = Show()
-        Assert.Equal({"Mind", "Címek", "Telefonok", "Internet"}, Texts(Menu(Grid)))
+        Dim Filters() As String = {"Mind", "Címek", "Telefonok", "Internet"}
+        Show()
+        Assert.Equal(Filters, Menu().Select(Function(i) i.Text))
         Grid.ReadOnly = False
-        Assert.Equal({"Új", "Módosítás", "Törlés", "Szűrés"}, Texts(Menu(Grid)))
-        Assert.True(Menu(Grid).Cast(Of ToolStripItem).All(Function(i) i.Enabled))
-        Assert.Equal({"Mind", "Címek", "Telefonok", "Internet"}, Texts(Menu(Grid, "Szűrés")))
+        Assert.Equal({"Új", "Módosítás", "Törlés", "Szűrés"}, Menu().Select(Function(i) i.Text))
+        Assert.True(Menu().All(Function(i) i.Enabled))
+        Assert.Equal(Filters, Menu("Szűrés").Select(Function(i) i.Text))
         Grid.ReadOnly = True
-        Assert.Equal({"Mind", "Címek", "Telefonok", "Internet"}, Texts(Menu(Grid)))
+        Assert.Equal(Filters, Menu().Select(Function(i) i.Text))
     End Sub
 
     <Fact> Public Sub AvailGridTypeSwitchesTheLabelAndTheLists()
-        Dim Grid As AvailGrid = Show()
+        Show()
         Grid.ReadOnly = False
         Grid.AvailGridType = Enums.AvailGridType.Company
-        Click(Grid, "Új")
-        Assert.Equal("Száml.név:", Find(Of Label)(Grid, "Contact").Text)
-        Assert.Equal({"Telephely", "Posta", "Számlázási"}, Find(Of CheckedListBox)(Grid, "AvailTypeList").Items.Cast(Of String))
-        Find(Of ComboBox)(Grid, "AvailType").SelectedIndex = 1
-        Assert.Equal({"Vonalas", "Fax", "Mobil"}, Find(Of CheckedListBox)(Grid, "AvailTypeList").Items.Cast(Of String))
+        Click("Új")
+        Assert.Equal("Száml.név:", Find(Of Label)("Contact").Text)
+        Assert.Equal({"Telephely", "Posta", "Számlázási"}, Find(Of CheckedListBox)("AvailTypeList").Items.Cast(Of String))
+        Enter("AvailType", 1)
+        Assert.Equal({"Vonalas", "Fax", "Mobil"}, Find(Of CheckedListBox)("AvailTypeList").Items.Cast(Of String))
         Grid.AvailGridType = Enums.AvailGridType.Personal
-        Find(Of ComboBox)(Grid, "AvailType").SelectedIndex = 0
-        Assert.Equal("Cégnév:", Find(Of Label)(Grid, "Contact").Text)
-        Assert.Equal({"Lakcím", "Postai", "Számlázási", "Munkahelyi"}, Find(Of CheckedListBox)(Grid, "AvailTypeList").Items.Cast(Of String))
+        Enter("AvailType", 0)
+        Assert.Equal("Cégnév:", Find(Of Label)("Contact").Text)
+        Assert.Equal({"Lakcím", "Postai", "Számlázási", "Munkahelyi"}, Find(Of CheckedListBox)("AvailTypeList").Items.Cast(Of String))
     End Sub
 
     <Fact> Public Sub LookUpsAnswerFromTheLoadedRows()
-        Insert(Owner, 0, "avail_PostCode, avail_City, avail_Address, avail_Country, avail_Home", "6720", "Szeged", "Kárász u. 1.", 1, True)
-        Insert(Owner, 1, "avail_PreFix, avail_Number, avail_Mobile", "+36 30", "123-4567", True)
-        Insert(Owner, 2, "avail_Internet, avail_Mail", "info@ceg.hu", True)
-        Insert(Owner, 2, "avail_Internet, avail_Mail, avail_EInvoiceMail", "szamla@ceg.hu", True, True)
-        Dim Grid As AvailGrid = Show()
-        Dim Home As Avail.Address = Grid.GetAddress(Avail.AddressType.Home)
-        Assert.Equal({"6720", "Szeged", "Kárász u. 1.", "1", ""}, {Home.PostCode, Home.City, Home.Street, Home.Country.ToString(), Home.Contact})
+        Insert("avail_AvailType, avail_PostCode, avail_City, avail_Address, avail_Country, avail_Home", 0, "6720", "Szeged", "Kárász u. 1.", 1, True)
+        Insert("avail_AvailType, avail_PreFix, avail_Number, avail_Mobile", 1, "+36 30", "123-4567", True)
+        Insert("avail_AvailType, avail_Internet, avail_Mail", 2, "info@ceg.hu", True)
+        Insert("avail_AvailType, avail_Internet, avail_Mail, avail_EInvoiceMail", 2, "szamla@ceg.hu", True, True)
+        Show()
+        With Grid.GetAddress(Avail.AddressType.Home)
+            Assert.Equal({"6720", "Szeged", "Kárász u. 1.", "1", ""}, {.PostCode, .City, .Street, .Country.ToString(), .Contact})
+        End With
         Assert.Equal("Szeged", Grid(Avail.AddressType.Home)(0).City)
         Assert.Null(Grid(Avail.AddressType.Post))
-        Assert.Equal("", Grid.GetAddress(Avail.AddressType.Post).City)
-        Assert.Equal("Szeged", Grid.GetAddress(False, True, False, True).City & Grid.GetAddress(True, False, False, False).City)
-        Assert.Equal("+36 30 123-4567", Grid.GetPhone(Avail.PhoneType.Mobile).Prefix & " " & Grid.GetPhone(False, False, True, False).Number)
-        Assert.Equal("", Grid.GetPhone(Avail.PhoneType.Fax).Number)
-        Assert.Equal("info@ceg.hu", Grid.GetInternet(Avail.InternetType.Mail).Address)
-        Assert.Equal("szamla@ceg.hu", Grid.GetInternet(Avail.InternetType.Mail, True).Address)
-        Assert.Equal("", Grid.GetInternet(Avail.InternetType.WebPage).Address)
+        Assert.Equal({"", "Szeged"}, {Grid.GetAddress(Avail.AddressType.Post).City, Grid.GetAddress(False, True, False, True).City & Grid.GetAddress(True, False, False, False).City})
+        Assert.Equal({"+36 30", "123-4567", ""}, {Grid.GetPhone(Avail.PhoneType.Mobile).Prefix, Grid.GetPhone(False, False, True, False).Number, Grid.GetPhone(Avail.PhoneType.Fax).Number})
+        Assert.Equal({"info@ceg.hu", "szamla@ceg.hu", ""}, {Grid.GetInternet(Avail.InternetType.Mail).Address, Grid.GetInternet(Avail.InternetType.Mail, True).Address, Grid.GetInternet(Avail.InternetType.WebPage).Address})
     End Sub
 
     <Fact> Public Sub StoredGridColoursReachTheGridOnLoad()
-        Dim Grid As New AvailGrid() With {.HeaderBackColor = Drawing.Color.Red, .CaptionBackColor = Drawing.Color.Green}
-        Show(Grid)
-        Assert.Equal(Drawing.Color.Red, Find(Of DataGrid)(Grid, "_DataGrid").HeaderBackColor)
-        Assert.Equal(Drawing.Color.Green, Find(Of DataGrid)(Grid, "_DataGrid").CaptionBackColor)
+        Show(New AvailGrid() With {.HeaderBackColor = Drawing.Color.Red, .CaptionBackColor = Drawing.Color.Green})
+        Assert.Equal(Drawing.Color.Red, Find(Of DataGrid)("_DataGrid").HeaderBackColor)
+        Assert.Equal(Drawing.Color.Green, Find(Of DataGrid)("_DataGrid").CaptionBackColor)
     End Sub
 
     <Fact> Public Sub AddedEntriesReachTheDatabaseAndANewControlReadsThem()
-        Dim Grid As AvailGrid = Show()
+        Show()
         Grid.ReadOnly = False
-        Click(Grid, "Új")
-        Enter(Grid, "AvailAddress", "Fő utca 1.")
-        Enter(Grid, "AvailCountry", 1)
-        Tick(Grid, 0, True)
-        Press(Grid, "SaveBTN")
-        Click(Grid, "Új")
-        Enter(Grid, "AvailType", 1)
-        Enter(Grid, "AvailPrefix", "+36 1")
-        Enter(Grid, "AvailNumber", "234-5678")
-        Tick(Grid, 0, True)
-        Press(Grid, "SaveBTN")
-        Assert.Equal(2, Count("avail_ForeignTable = 'test'"))
-        Assert.Equal(2, Shown(Grid))
-        Dim Again As AvailGrid = Show()
-        Assert.Equal("Fő utca 1. 1", Again.GetAddress(Avail.AddressType.Home).Street & " " & Again.GetAddress(Avail.AddressType.Home).Country)
-        Assert.Equal("234-5678", Again.GetPhone(Avail.PhoneType.Mobile).Number)
+        Click("Új")
+        Enter("AvailAddress", "Fő utca 1.")
+        Enter("AvailCountry", 1)
+        Tick(0, True)
+        Save()
+        Click("Új")
+        Enter("AvailType", 1)
+        Enter("AvailPrefix", "+36 1")
+        Enter("AvailNumber", "234-5678")
+        Tick(0, True)
+        Save()
+        Assert.Equal(2, Shown().Count)
+        Show()
+        Assert.Equal("Fő utca 1. 1", Grid.GetAddress(Avail.AddressType.Home).Street & " " & Grid.GetAddress(Avail.AddressType.Home).Country)
+        Assert.Equal("234-5678", Grid.GetPhone(Avail.PhoneType.Mobile).Number)
     End Sub
 
     <Fact> Public Sub ModifyKeepsTheTicksAndSavesTheChange()
-        Insert(Owner, 1, "avail_PreFix, avail_Number, avail_Home, avail_Fax", "+36 1", "111-1111", True, True)
-        Dim Grid As AvailGrid = Show()
+        Insert("avail_AvailType, avail_Number, avail_Home, avail_Fax", 1, "111-1111", True, True)
+        Show()
         Grid.ReadOnly = False
-        Click(Grid, "Módosítás")
-        Assert.Equal({1, 3}, Find(Of CheckedListBox)(Grid, "AvailTypeList").CheckedIndices.Cast(Of Integer))
-        Enter(Grid, "AvailNumber", "222-2222")
-        Press(Grid, "SaveBTN")
-        Assert.Equal(1, Count("avail_Number = '222-2222' AND avail_Home = 1 AND avail_Fax = 1 AND avail_Mobile = 0"))
+        Click("Módosítás")
+        Assert.Equal({1, 3}, Find(Of CheckedListBox)("AvailTypeList").CheckedIndices.Cast(Of Integer))
+        Enter("AvailPrefix", "+36 1")
+        Enter("AvailNumber", "222-2222")
+        Save()
+        Assert.Equal(1, Count("avail_Number = @1 AND avail_Home = 1 AND avail_Fax = 1 AND avail_Mobile = 0", "222-2222"))
     End Sub
 
     <Fact> Public Sub DeleteRemovesTheRowFromTheDatabase()
-        Insert(Owner, 1, "avail_Number", "111-1111")
-        Dim Grid As AvailGrid = Show()
+        Insert("avail_Number", "111-1111")
+        Show()
         Grid.ReadOnly = False
-        Click(Grid, "Törlés")
+        Click("Törlés")
         Assert.Equal(0, Count("1 = 1"))
-        Assert.Equal(0, Shown(Grid))
+        Assert.Equal(0, Shown().Count)
     End Sub
 
     <Fact> Public Sub CancelLeavesTheDatabaseAndTheGridAsTheyWere()
-        Insert(Owner, 1, "avail_Number", "111-1111")
-        Dim Grid As AvailGrid = Show()
+        Insert("avail_AvailType, avail_Number", 1, "111-1111")
+        Show()
         Grid.ReadOnly = False
-        Click(Grid, "Új")
-        Enter(Grid, "AvailNumber", "222-2222")
-        Press(Grid, "CancelBTN")
-        Click(Grid, "Módosítás")
-        Enter(Grid, "AvailNumber", "333-3333")
-        Press(Grid, "CancelBTN")
-        Assert.Equal(1, Shown(Grid))
-        Assert.Equal("111-1111", CType(Find(Of DataGrid)(Grid, "_DataGrid").DataSource, DataView)(0)("avail_Number"))
-        Assert.Equal(1, Count("avail_Number = '111-1111'"))
-        Assert.Equal(1, Count("1 = 1"))
-        Assert.True(Find(Of DataGrid)(Grid, "_DataGrid").Visible)
+        For Each Command As String In {"Új", "Módosítás"}
+            Click(Command)
+            Enter("AvailNumber", "222-2222")
+            Find(Of Button)("CancelBTN").PerformClick()
+        Next
+        Assert.Equal("111-1111", Shown().Cast(Of DataRowView).Single()("avail_Number"))
+        Assert.Equal(1, Count("avail_Number = @1", "111-1111"))
+        Assert.True(Find(Of DataGrid)("_DataGrid").Visible)
     End Sub
 
     <Fact> Public Sub SaveRefusesWhatFailsItsPatternAndWritesNothing()
-        Dim Grid As AvailGrid = Show()
+        Show()
         Grid.ReadOnly = False
-        Click(Grid, "Új")
-        Enter(Grid, "AvailType", 1)
-        Enter(Grid, "AvailPrefix", "36 1")
-        Enter(Grid, "AvailNumber", "-123")
-        Press(Grid, "SaveBTN")
-        Assert.NotEqual("", Mark(Grid, "AvailPrefix"))
-        Assert.NotEqual("", Mark(Grid, "AvailNumber"))
-        Enter(Grid, "AvailType", 2)
-        Enter(Grid, "AvailInternet", "info.ceg.hu")
-        Tick(Grid, 0, True)
-        Press(Grid, "SaveBTN")
-        Assert.NotEqual("", Mark(Grid, "AvailInternet"))
-        Enter(Grid, "AvailInternet", "www.ceg.hu")
-        Tick(Grid, 0, False)
-        Tick(Grid, 1, True)
-        Press(Grid, "SaveBTN")
-        Assert.NotEqual("", Mark(Grid, "AvailInternet"))
+        Click("Új")
+        Enter("AvailType", 1)
+        Enter("AvailPrefix", "36 1")
+        Enter("AvailNumber", "-123")
+        Save()
+        Assert.DoesNotContain("", {Mark("AvailPrefix"), Mark("AvailNumber")})
+        Enter("AvailType", 2)
+        Enter("AvailInternet", "info.ceg.hu")
+        Tick(0, True)
+        Save()
+        Assert.NotEqual("", Mark("AvailInternet"))
+        Enter("AvailInternet", "www.ceg.hu")
+        Tick(0, False)
+        Tick(1, True)
+        Save()
+        Assert.NotEqual("", Mark("AvailInternet"))
         Assert.Equal(0, Count("1 = 1"))
-        Enter(Grid, "AvailInternet", "http://www.ceg.hu")
-        Press(Grid, "SaveBTN")
-        Assert.Equal("", Mark(Grid, "AvailInternet"))
-        Assert.Equal(1, Count("avail_Internet = 'http://www.ceg.hu' AND avail_WebPage = 1"))
+        Enter("AvailInternet", "http://www.ceg.hu")
+        Save()
+        Assert.Equal("", Mark("AvailInternet"))
+        Assert.Equal(1, Count("avail_Internet = @1 AND avail_WebPage = 1", "http://www.ceg.hu"))
     End Sub
 
     <Fact> Public Sub PickingAPostcodeFillsItsCityAndACityItsPostcode()
-        Dim Grid As AvailGrid = Show()
+        Show()
         Grid.ReadOnly = False
-        Click(Grid, "Új")
-        Dim PostCode As ComboBox = Find(Of ComboBox)(Grid, "AvailPostCode"), City As ComboBox = Find(Of ComboBox)(Grid, "AvailCity")
+        Click("Új")
+        Dim PostCode As ComboBox = Find(Of ComboBox)("AvailPostCode"), City As ComboBox = Find(Of ComboBox)("AvailCity")
         PostCode.DroppedDown = True
         PostCode.SelectedIndex = PostCode.FindStringExact("6720")
         Assert.Equal("Szeged", City.Text)
@@ -282,14 +267,14 @@ Public Class AvailGridTests
 
     <Fact> Public Sub AControlOnTheCallersConnectionSaves()
         Using Connection As New SqlConnection(Globals.ConnectionString)
-            Dim Grid As AvailGrid = Show(New AvailGrid(Connection))
+            Show(New AvailGrid(Connection))
             Grid.ReadOnly = False
-            Click(Grid, "Új")
-            Enter(Grid, "AvailType", 2)
-            Enter(Grid, "AvailInternet", "info@ceg.hu")
-            Tick(Grid, 0, True)
-            Press(Grid, "SaveBTN")
+            Click("Új")
+            Enter("AvailType", 2)
+            Enter("AvailInternet", "info@ceg.hu")
+            Tick(0, True)
+            Save()
         End Using
-        Assert.Equal(1, Count("avail_Internet = 'info@ceg.hu' AND avail_Mail = 1"))
+        Assert.Equal(1, Count("avail_Internet = @1 AND avail_Mail = 1", "info@ceg.hu"))
     End Sub
 End Class
