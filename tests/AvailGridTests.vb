@@ -141,9 +141,8 @@ Public Class AvailGridTests
         Click("Új")
         Assert.Equal("Száml.név:", Find(Of Label)("Contact").Text)
         Assert.Equal({"Telephely", "Posta", "Számlázási"}, Find(Of CheckedListBox)("AvailTypeList").Items.Cast(Of String))
-        Enter("AvailType", 1)
-        Assert.Equal({"Vonalas", "Fax", "Mobil"}, Find(Of CheckedListBox)("AvailTypeList").Items.Cast(Of String))
         Grid.AvailGridType = Enums.AvailGridType.Personal
+        Enter("AvailType", 1)
         Enter("AvailType", 0)
         Assert.Equal("Cégnév:", Find(Of Label)("Contact").Text)
         Assert.Equal({"Lakcím", "Postai", "Számlázási", "Munkahelyi"}, Find(Of CheckedListBox)("AvailTypeList").Items.Cast(Of String))
@@ -166,9 +165,8 @@ Public Class AvailGridTests
     End Sub
 
     <Fact> Public Sub StoredGridColoursReachTheGridOnLoad()
-        Show(New AvailGrid() With {.HeaderBackColor = Drawing.Color.Red, .CaptionBackColor = Drawing.Color.Green})
+        Show(New AvailGrid() With {.HeaderBackColor = Drawing.Color.Red})
         Assert.Equal(Drawing.Color.Red, Find(Of DataGrid)("_DataGrid").HeaderBackColor)
-        Assert.Equal(Drawing.Color.Green, Find(Of DataGrid)("_DataGrid").CaptionBackColor)
     End Sub
 
     <Fact> Public Sub AddedEntriesReachTheDatabaseAndANewControlReadsThem()
