@@ -107,10 +107,12 @@ Partial Public NotInheritable Class AvailGrid
         Me.SqlSelectCommand2.Connection = Me._SqlConnection
         Me.SqlSelectCommand2.Parameters.Add(New System.Data.SqlClient.SqlParameter("@avail_ForeignTable", System.Data.SqlDbType.NVarChar, 50))
         Me.SqlSelectCommand2.Parameters.Add(New System.Data.SqlClient.SqlParameter("@avail_ForeignId", System.Data.SqlDbType.Int))
-        Me.SqlInsertCommand2.CommandText = "INSERT INTO objAvail (" & AVAIL_COLUMNS & ") VALUES (" & AVAIL_COLUMNS.Replace("avail_", "@avail_") & _
+        ' The adapter writes every objAvail column but the key, which comes first.
+        Dim Columns As String = String.Join(", ", Me.BaseDataSet.objAvail.Columns.Cast(Of System.Data.DataColumn)().Skip(1).Select(Function(Column) Column.ColumnName))
+        Me.SqlInsertCommand2.CommandText = "INSERT INTO objAvail (" & Columns & ") VALUES (" & Columns.Replace("avail_", "@avail_") & _
             "); SELECT * FROM objAvail WHERE avail_UniId = SCOPE_IDENTITY()"
         Me.SqlInsertCommand2.Connection = Me._SqlConnection
-        Me.SqlUpdateCommand2.CommandText = "UPDATE objAvail SET " & System.Text.RegularExpressions.Regex.Replace(AVAIL_COLUMNS, "\w+", "$0 = @$0") & _
+        Me.SqlUpdateCommand2.CommandText = "UPDATE objAvail SET " & System.Text.RegularExpressions.Regex.Replace(Columns, "\w+", "$0 = @$0") & _
             " WHERE avail_UniId = @avail_UniId"
         Me.SqlUpdateCommand2.Connection = Me._SqlConnection
         Me.SqlDeleteCommand2.CommandText = "DELETE FROM objAvail WHERE avail_UniId = @avail_UniId"
@@ -273,12 +275,5 @@ Partial Public NotInheritable Class AvailGrid
         Me.Size = New System.Drawing.Size(600, 200)
         Me.ReadOnly = Me._ReadOnly
     End Sub
-
-    ''' <summary>
-    ''' The objAvail columns that the adapter writes, all but the key.
-    ''' </summary>
-    Const AVAIL_COLUMNS As String = "avail_ForeignTable, avail_ForeignId, avail_AvailType, avail_PostCode, avail_City, avail_Address, " & _
-        "avail_Country, avail_PreFix, avail_Number, avail_Internet, avail_Contact, avail_Home, avail_Post, avail_Invoice, avail_Work, " & _
-        "avail_Mobile, avail_Fax, avail_Mail, avail_WebPage, avail_EInvoiceMail, avail_Spam"
 
 End Class
