@@ -147,10 +147,10 @@ Partial Public NotInheritable Class AvailGrid
          ReDim Addr(Result.Length - 1)
 
          For i = 0 To Result.Length - 1
-            Value = New Avail.Address(CType(Result(i).Item("avail_PostCode"), String), _
-                                      CType(Result(i).Item("avail_City"), String), _
-                                    CType(Result(i).Item("avail_Address"), String), _
-                                    CType(Result(i).Item("avail_Country"), Int32), Result(i).Item("avail_Contact"))
+            Value = New Avail.Address(Result(i).Item("avail_PostCode").ToString(), _
+                                      Result(i).Item("avail_City").ToString(), _
+                                    Result(i).Item("avail_Address").ToString(), _
+                                    CType(IIf(IsDBNull(Result(i).Item("avail_Country")), 0, Result(i).Item("avail_Country")), Int32), Result(i).Item("avail_Contact"))
             Addr(i) = Value
          Next
          Return Addr
@@ -188,7 +188,7 @@ Partial Public NotInheritable Class AvailGrid
             Dim Result As New Avail.Address(CType(.Item("avail_PostCode"), String), _
                CType(.Item("avail_City"), String), _
                CType(.Item("avail_Address"), String), _
-               CType(.Item("avail_Country"), Int32), .Item("avail_Contact"))
+               CType(IIf(IsDBNull(.Item("avail_Country")), 0, .Item("avail_Country")), Int32), .Item("avail_Contact"))
             Return Result
          End With
       End Get
@@ -211,10 +211,10 @@ Partial Public NotInheritable Class AvailGrid
             Return New Avail.Address("", "", "", 0, "")
 
          With Me.BaseDataSet.objAvail.Select(AddrStr)(0)
-            Dim Result As New Avail.Address(CType(.Item("avail_PostCode"), String), _
-               CType(.Item("avail_City"), String), _
-               CType(.Item("avail_Address"), String), _
-               CType(.Item("avail_Country"), Int32), .Item("avail_Contact"))
+            Dim Result As New Avail.Address(.Item("avail_PostCode").ToString(), _
+               .Item("avail_City").ToString(), _
+               .Item("avail_Address").ToString(), _
+               CType(IIf(IsDBNull(.Item("avail_Country")), 0, .Item("avail_Country")), Int32), .Item("avail_Contact"))
             Return Result
          End With
       End Get
@@ -238,8 +238,8 @@ Partial Public NotInheritable Class AvailGrid
          If Me.BaseDataSet.objAvail.Select(PhoneStr).Length = 0 Then Return New Avail.Phone("", "")
 
          With Me.BaseDataSet.objAvail.Select(PhoneStr)(0)
-            Dim Result As New Avail.Phone(CType(.Item("avail_PreFix"), String), _
-               CType(.Item("avail_Number"), String))
+            Dim Result As New Avail.Phone(.Item("avail_PreFix").ToString(), _
+               .Item("avail_Number").ToString())
             Return Result
          End With
       End Get
@@ -259,8 +259,8 @@ Partial Public NotInheritable Class AvailGrid
          If Me.BaseDataSet.objAvail.Select(PhoneStr).Length = 0 Then Return New Avail.Phone("", "")
 
          With Me.BaseDataSet.objAvail.Select(PhoneStr)(0)
-            Dim Result As New Avail.Phone(CType(.Item("avail_PreFix"), String), _
-               CType(.Item("avail_Number"), String))
+            Dim Result As New Avail.Phone(.Item("avail_PreFix").ToString(), _
+               .Item("avail_Number").ToString())
             Return Result
          End With
       End Get
@@ -291,7 +291,7 @@ Partial Public NotInheritable Class AvailGrid
          If Me.BaseDataSet.objAvail.Select(PhoneStr).Length = 0 Then Return New Avail.Internet("")
 
          With Me.BaseDataSet.objAvail.Select(PhoneStr)(0)
-            Dim Result As New Avail.Internet(CType(.Item("avail_Internet"), String))
+            Dim Result As New Avail.Internet(.Item("avail_Internet").ToString())
 
             Return Result
          End With

@@ -150,7 +150,10 @@ Public Class AvailGridTests
 
     <Fact> Public Sub LookUpsAnswerFromTheLoadedRows()
         Insert("avail_AvailType, avail_PostCode, avail_City, avail_Address, avail_Country, avail_Home", 0, "6720", "Szeged", "Kárász u. 1.", 1, True)
+        Insert("avail_AvailType, avail_Address, avail_Work", 0, "Posta u. 2.", True)
         Insert("avail_AvailType, avail_PreFix, avail_Number, avail_Mobile", 1, "+36 30", "123-4567", True)
+        Insert("avail_AvailType, avail_Number, avail_Fax", 1, "765-4321", True)
+        Insert("avail_AvailType, avail_WebPage", 2, True)
         Insert("avail_AvailType, avail_Internet, avail_Mail", 2, "info@ceg.hu", True)
         Insert("avail_AvailType, avail_Internet, avail_Mail, avail_EInvoiceMail", 2, "szamla@ceg.hu", True, True)
         Show()
@@ -160,7 +163,12 @@ Public Class AvailGridTests
         Assert.Equal("Szeged", Grid(Avail.AddressType.Home)(0).City)
         Assert.Null(Grid(Avail.AddressType.Post))
         Assert.Equal({"", "Szeged"}, {Grid.GetAddress(Avail.AddressType.Post).City, Grid.GetAddress(False, True, False, True).City & Grid.GetAddress(True, False, False, False).City})
-        Assert.Equal({"+36 30", "123-4567", ""}, {Grid.GetPhone(Avail.PhoneType.Mobile).Prefix, Grid.GetPhone(False, False, True, False).Number, Grid.GetPhone(Avail.PhoneType.Fax).Number})
+        ' A row's empty columns read as "" and its empty country as 0.
+        With Grid.GetAddress(False, True, False, True)
+            Assert.Equal({"", "", "Posta u. 2.", "0"}, {.PostCode, .City, .Street, .Country.ToString()})
+        End With
+        Assert.Equal({"Posta u. 2.", "0"}, {Grid(Avail.AddressType.Work)(0).Street, Grid.GetAddress(Avail.AddressType.Work).Country.ToString()})
+        Assert.Equal({"+36 30", "123-4567", "", "765-4321"}, {Grid.GetPhone(Avail.PhoneType.Mobile).Prefix, Grid.GetPhone(False, False, True, False).Number, Grid.GetPhone(Avail.PhoneType.Fax).Prefix, Grid.GetPhone(False, False, False, True).Number})
         Assert.Equal({"info@ceg.hu", "szamla@ceg.hu", ""}, {Grid.GetInternet(Avail.InternetType.Mail).Address, Grid.GetInternet(Avail.InternetType.Mail, True).Address, Grid.GetInternet(Avail.InternetType.WebPage).Address})
     End Sub
 
