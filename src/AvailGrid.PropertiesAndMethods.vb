@@ -40,10 +40,10 @@ Partial Public NotInheritable Class AvailGrid
    <Category("Base")> _
    Public Property ForeignTable() As String
       Get
-         Return Me._ForeginTable
+         Return Me._ForeignTable
       End Get
       Set(ByVal Value As String)
-         Me._ForeginTable = Value
+         Me._ForeignTable = Value
          ' The select command must already hold a parameter with this name, or the indexer throws.
          ' Set this before the adapter fills, or the previous value is used.
          Me._SqlDataAdapter.SelectCommand.Parameters("@avail_ForeignTable").Value = Value

@@ -127,7 +127,7 @@ Partial Public NotInheritable Class AvailGrid
     Private _SelectionBackColor = Color.FromArgb(51, 94, 168)
     Private _SelectionForeColor = Color.FromArgb(255, 255, 225)
 
-    Private _ForeginTable As String = ""
+    Private _ForeignTable As String = ""
     Private _ForeignId As Integer = 0
     Private _CityHUN_TableName As DataTable = Nothing
     Private _PostCode_Column As String = ""
