@@ -276,21 +276,21 @@ Partial Public NotInheritable Class AvailGrid
    Public ReadOnly Property [GetInternet](ByVal InternetType As Avail.InternetType, ByVal EInvoiceMail As Boolean) As Avail.Internet
       Get
          ' avail_AvailType 2 marks internet rows.
-         Dim PhoneStr As String = "avail_AvailType = 2 AND "
+         Dim InternetStr As String = "avail_AvailType = 2 AND "
          Select Case InternetType
             Case Avail.InternetType.Mail
-               PhoneStr &= "avail_Mail = 1"
+               InternetStr &= "avail_Mail = 1"
             Case Avail.InternetType.WebPage
-               PhoneStr &= "avail_WebPage = 1"
+               InternetStr &= "avail_WebPage = 1"
          End Select
 
          ' The e-invoice flag is always part of the filter. Mail with EInvoiceMail True gives
          ' "avail_AvailType = 2 AND avail_Mail = 1 AND avail_EInvoiceMail=1".
-         PhoneStr &= " AND avail_EInvoiceMail=" & CType(IIf(EInvoiceMail = True, "1", "0"), String)
+         InternetStr &= " AND avail_EInvoiceMail=" & CType(IIf(EInvoiceMail = True, "1", "0"), String)
 
-         If Me.BaseDataSet.objAvail.Select(PhoneStr).Length = 0 Then Return New Avail.Internet("")
+         If Me.BaseDataSet.objAvail.Select(InternetStr).Length = 0 Then Return New Avail.Internet("")
 
-         With Me.BaseDataSet.objAvail.Select(PhoneStr)(0)
+         With Me.BaseDataSet.objAvail.Select(InternetStr)(0)
             Dim Result As New Avail.Internet(.Item("avail_Internet").ToString())
 
             Return Result
