@@ -142,16 +142,14 @@ Partial Public NotInheritable Class AvailGrid
 
          Dim Addr() As Avail.Address
          Dim i As Int32
-         Dim Value As Avail.Address
 
          ReDim Addr(Result.Length - 1)
 
          For i = 0 To Result.Length - 1
-            Value = New Avail.Address(Result(i).Item("avail_PostCode").ToString(), _
+            Addr(i) = New Avail.Address(Result(i).Item("avail_PostCode").ToString(), _
                                       Result(i).Item("avail_City").ToString(), _
                                     Result(i).Item("avail_Address").ToString(), _
                                     CType(IIf(IsDBNull(Result(i).Item("avail_Country")), 0, Result(i).Item("avail_Country")), Int32), Result(i).Item("avail_Contact"))
-            Addr(i) = Value
          Next
          Return Addr
       End Get
@@ -185,11 +183,10 @@ Partial Public NotInheritable Class AvailGrid
             If IsDBNull(.Item("avail_Address")) Then .Item("avail_Address") = ""
             If IsDBNull(.Item("avail_Contact")) Then .Item("avail_Contact") = ""
 
-            Dim Result As New Avail.Address(CType(.Item("avail_PostCode"), String), _
+            Return New Avail.Address(CType(.Item("avail_PostCode"), String), _
                CType(.Item("avail_City"), String), _
                CType(.Item("avail_Address"), String), _
                CType(IIf(IsDBNull(.Item("avail_Country")), 0, .Item("avail_Country")), Int32), .Item("avail_Contact"))
-            Return Result
          End With
       End Get
    End Property
@@ -211,11 +208,10 @@ Partial Public NotInheritable Class AvailGrid
             Return New Avail.Address("", "", "", 0, "")
 
          With Me.BaseDataSet.objAvail.Select(AddrStr)(0)
-            Dim Result As New Avail.Address(.Item("avail_PostCode").ToString(), _
+            Return New Avail.Address(.Item("avail_PostCode").ToString(), _
                .Item("avail_City").ToString(), _
                .Item("avail_Address").ToString(), _
                CType(IIf(IsDBNull(.Item("avail_Country")), 0, .Item("avail_Country")), Int32), .Item("avail_Contact"))
-            Return Result
          End With
       End Get
    End Property
@@ -238,9 +234,8 @@ Partial Public NotInheritable Class AvailGrid
          If Me.BaseDataSet.objAvail.Select(PhoneStr).Length = 0 Then Return New Avail.Phone("", "")
 
          With Me.BaseDataSet.objAvail.Select(PhoneStr)(0)
-            Dim Result As New Avail.Phone(.Item("avail_PreFix").ToString(), _
+            Return New Avail.Phone(.Item("avail_PreFix").ToString(), _
                .Item("avail_Number").ToString())
-            Return Result
          End With
       End Get
    End Property
@@ -259,9 +254,8 @@ Partial Public NotInheritable Class AvailGrid
          If Me.BaseDataSet.objAvail.Select(PhoneStr).Length = 0 Then Return New Avail.Phone("", "")
 
          With Me.BaseDataSet.objAvail.Select(PhoneStr)(0)
-            Dim Result As New Avail.Phone(.Item("avail_PreFix").ToString(), _
+            Return New Avail.Phone(.Item("avail_PreFix").ToString(), _
                .Item("avail_Number").ToString())
-            Return Result
          End With
       End Get
    End Property
@@ -291,9 +285,7 @@ Partial Public NotInheritable Class AvailGrid
          If Me.BaseDataSet.objAvail.Select(InternetStr).Length = 0 Then Return New Avail.Internet("")
 
          With Me.BaseDataSet.objAvail.Select(InternetStr)(0)
-            Dim Result As New Avail.Internet(.Item("avail_Internet").ToString())
-
-            Return Result
+            Return New Avail.Internet(.Item("avail_Internet").ToString())
          End With
       End Get
    End Property
