@@ -280,7 +280,7 @@ Partial Public NotInheritable Class AvailGrid
 
          ' The e-invoice flag is always part of the filter. Mail with EInvoiceMail True gives
          ' "avail_AvailType = 2 AND avail_Mail = 1 AND avail_EInvoiceMail=1".
-         InternetStr &= " AND avail_EInvoiceMail=" & CType(IIf(EInvoiceMail = True, "1", "0"), String)
+         InternetStr &= " AND avail_EInvoiceMail=" & If(EInvoiceMail, "1", "0")
 
          If Me.BaseDataSet.objAvail.Select(InternetStr).Length = 0 Then Return New Avail.Internet("")
 
