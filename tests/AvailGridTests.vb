@@ -102,8 +102,8 @@ Public Class AvailGridTests
     End Function
 
     <Fact> Public Sub LoadShowsExactlyTheOwnersRowsAndTheLists()
-        Insert("avail_AvailType, avail_City", 0, "Budapest")
-        Insert("avail_AvailType, avail_Number", 1, "123-4567")
+        Insert("avail_AvailType, avail_City", Avail.AvailType.Addres, "Budapest")
+        Insert("avail_AvailType, avail_Number", Avail.AvailType.Phone, "123-4567")
         Execute("INSERT INTO objAvail (avail_ForeignTable, avail_ForeignId) VALUES ('other', @0), ('test', @0 + 1000)")
         Show()
         Assert.Equal(2, Shown().Count)
@@ -112,7 +112,7 @@ Public Class AvailGridTests
     End Sub
 
     <Fact> Public Sub FilterShowsOnlyItsType()
-        For Each Type As Integer In {0, 1, 1, 2}
+        For Each Type As Avail.AvailType In {Avail.AvailType.Addres, Avail.AvailType.Phone, Avail.AvailType.Phone, Avail.AvailType.Internet}
             Insert("avail_AvailType", Type)
         Next
         Show()
@@ -142,20 +142,20 @@ Public Class AvailGridTests
         Assert.Equal("Száml.név:", Find(Of Label)("Contact").Text)
         Assert.Equal({"Telephely", "Posta", "Számlázási"}, Find(Of CheckedListBox)("AvailTypeList").Items.Cast(Of String))
         Grid.AvailGridType = Enums.AvailGridType.Personal
-        Enter("AvailType", 1)
-        Enter("AvailType", 0)
+        Enter("AvailType", Avail.AvailType.Phone)
+        Enter("AvailType", Avail.AvailType.Addres)
         Assert.Equal("Cégnév:", Find(Of Label)("Contact").Text)
         Assert.Equal({"Lakcím", "Postai", "Számlázási", "Munkahelyi"}, Find(Of CheckedListBox)("AvailTypeList").Items.Cast(Of String))
     End Sub
 
     <Fact> Public Sub LookUpsAnswerFromTheLoadedRows()
-        Insert("avail_AvailType, avail_PostCode, avail_City, avail_Address, avail_Country, avail_Home", 0, "6720", "Szeged", "Kárász u. 1.", 1, True)
-        Insert("avail_AvailType, avail_Address, avail_Work", 0, "Posta u. 2.", True)
-        Insert("avail_AvailType, avail_PreFix, avail_Number, avail_Mobile", 1, "+36 30", "123-4567", True)
-        Insert("avail_AvailType, avail_Number, avail_Fax", 1, "765-4321", True)
-        Insert("avail_AvailType, avail_WebPage", 2, True)
-        Insert("avail_AvailType, avail_Internet, avail_Mail", 2, "info@ceg.hu", True)
-        Insert("avail_AvailType, avail_Internet, avail_Mail, avail_EInvoiceMail", 2, "szamla@ceg.hu", True, True)
+        Insert("avail_AvailType, avail_PostCode, avail_City, avail_Address, avail_Country, avail_Home", Avail.AvailType.Addres, "6720", "Szeged", "Kárász u. 1.", 1, True)
+        Insert("avail_AvailType, avail_Address, avail_Work", Avail.AvailType.Addres, "Posta u. 2.", True)
+        Insert("avail_AvailType, avail_PreFix, avail_Number, avail_Mobile", Avail.AvailType.Phone, "+36 30", "123-4567", True)
+        Insert("avail_AvailType, avail_Number, avail_Fax", Avail.AvailType.Phone, "765-4321", True)
+        Insert("avail_AvailType, avail_WebPage", Avail.AvailType.Internet, True)
+        Insert("avail_AvailType, avail_Internet, avail_Mail", Avail.AvailType.Internet, "info@ceg.hu", True)
+        Insert("avail_AvailType, avail_Internet, avail_Mail, avail_EInvoiceMail", Avail.AvailType.Internet, "szamla@ceg.hu", True, True)
         Show()
         With Grid.GetAddress(Avail.AddressType.Home)
             Assert.Equal({"6720", "Szeged", "Kárász u. 1.", "1", ""}, {.PostCode, .City, .Street, .Country.ToString(), .Contact})
@@ -186,7 +186,7 @@ Public Class AvailGridTests
         Tick(0, True)
         Save()
         Click("Új")
-        Enter("AvailType", 1)
+        Enter("AvailType", Avail.AvailType.Phone)
         Enter("AvailPrefix", "+36 1")
         Enter("AvailNumber", "234-5678")
         Tick(0, True)
@@ -198,7 +198,7 @@ Public Class AvailGridTests
     End Sub
 
     <Fact> Public Sub ModifyKeepsTheTicksAndSavesTheChange()
-        Insert("avail_AvailType, avail_Number, avail_Home, avail_Fax", 1, "111-1111", True, True)
+        Insert("avail_AvailType, avail_Number, avail_Home, avail_Fax", Avail.AvailType.Phone, "111-1111", True, True)
         Show()
         Grid.ReadOnly = False
         Click("Módosítás")
@@ -219,7 +219,7 @@ Public Class AvailGridTests
     End Sub
 
     <Fact> Public Sub CancelLeavesTheDatabaseAndTheGridAsTheyWere()
-        Insert("avail_AvailType, avail_Number", 1, "111-1111")
+        Insert("avail_AvailType, avail_Number", Avail.AvailType.Phone, "111-1111")
         Show()
         Grid.ReadOnly = False
         For Each Command As String In {"Új", "Módosítás"}
@@ -236,12 +236,12 @@ Public Class AvailGridTests
         Show()
         Grid.ReadOnly = False
         Click("Új")
-        Enter("AvailType", 1)
+        Enter("AvailType", Avail.AvailType.Phone)
         Enter("AvailPrefix", "36 1")
         Enter("AvailNumber", "-123")
         Save()
         Assert.DoesNotContain("", {Mark("AvailPrefix"), Mark("AvailNumber")})
-        Enter("AvailType", 2)
+        Enter("AvailType", Avail.AvailType.Internet)
         Enter("AvailInternet", "info.ceg.hu")
         Tick(0, True)
         Save()
@@ -276,7 +276,7 @@ Public Class AvailGridTests
             Show(New AvailGrid(Connection))
             Grid.ReadOnly = False
             Click("Új")
-            Enter("AvailType", 2)
+            Enter("AvailType", Avail.AvailType.Internet)
             Enter("AvailInternet", "info@ceg.hu")
             Tick(0, True)
             Save()
